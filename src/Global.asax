@@ -1,0 +1,1 @@
+<%@ Application Inherits="Dropdownlistsample.Global_asax" %>
