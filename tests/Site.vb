@@ -21,7 +21,7 @@ Public Class SiteFixture
         For attempt As Integer = 1 To 120
             Try
                 If browser.Get("/").Contains("<nav>") Then Return
-            Catch ex As HttpRequestException
+            Catch ex As AggregateException
             End Try
             Threading.Thread.Sleep(1000)
         Next
