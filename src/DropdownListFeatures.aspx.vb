@@ -77,10 +77,10 @@ Partial Public Class DropdownListFeatures
         states.Add(New CountryLists(24, "e", "Memoirs", "flag-sg"))
         states.Add(New CountryLists(25, "e", "Management", "flag-th"))
         states.Add(New CountryLists(26, "e", "Professional", "flag-ua"))
-        states.Add(New CountryLists(26, "e", "Reference", "flag-ua"))
-        states.Add(New CountryLists(26, "e", "Spirituality", "flag-ua"))
-        states.Add(New CountryLists(26, "e", "Sports", "flag-ua"))
-        states.Add(New CountryLists(26, "e", "Sciences", "flag-ua"))
+        states.Add(New CountryLists(27, "e", "Reference", "flag-ua"))
+        states.Add(New CountryLists(28, "e", "Spirituality", "flag-ua"))
+        states.Add(New CountryLists(29, "e", "Sports", "flag-ua"))
+        states.Add(New CountryLists(30, "e", "Sciences", "flag-ua"))
 
         ' DataSource and both field names must be set before DataBind, which reads them.
         ddlRoles.DataSource = states
@@ -112,10 +112,10 @@ Partial Public Class DropdownListFeatures
         states.Add(New stateLists(24, "e", "Memoirs", "flag-sg"))
         states.Add(New stateLists(25, "e", "Management", "flag-th"))
         states.Add(New stateLists(26, "e", "Professional", "flag-ua"))
-        states.Add(New stateLists(26, "e", "Reference", "flag-ua"))
-        states.Add(New stateLists(26, "e", "Spirituality", "flag-ua"))
-        states.Add(New stateLists(26, "e", "Sports", "flag-ua"))
-        states.Add(New stateLists(26, "e", "Sciences", "flag-ua"))
+        states.Add(New stateLists(27, "e", "Reference", "flag-ua"))
+        states.Add(New stateLists(28, "e", "Spirituality", "flag-ua"))
+        states.Add(New stateLists(29, "e", "Sports", "flag-ua"))
+        states.Add(New stateLists(30, "e", "Sciences", "flag-ua"))
 
         ddlMT.DataSource = states
         ' These names must match stateLists properties exactly, since binding resolves them by

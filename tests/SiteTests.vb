@@ -35,6 +35,19 @@ Public Class SiteTests
     End Sub
 
     <Fact>
+    Public Sub SportsKeepsItsOwnValueThroughAPostback()
+        Dim page As String = browser.Get("/DropdownListFeatures")
+        Dim fields As New Dictionary(Of String, String)
+        For Each name As String In {"ddlRoles", "ddlMT"}
+            Dim list As String = Regex.Match(page, "<select name=""[^""]*\$" & name & """.*?</select>", RegexOptions.Singleline).Value
+            fields("ctl00$MainContent$" & name) = Regex.Match(list, "<option value=""([^""]*)"">Sports<").Groups(1).Value
+        Next
+        page = browser.Post(page, fields)
+        Assert.Equal("Sports", Browser.Selected(page, "ddlRoles"))
+        Assert.Equal("Sports", Browser.Selected(page, "ddlMT"))
+    End Sub
+
+    <Fact>
     Public Sub APostbackWithoutTheAntiXsrfCookieFails()
         Dim page As String = browser.Get("/DropdownListFeatures")
         browser.Cookies.GetCookies(browser.Address)("__AntiXsrfToken").Expired = True
