@@ -69,4 +69,23 @@ Public Class SiteTests
         Assert.Equal(HttpStatusCode.NotFound, browser.Status)
         Assert.Contains("No type was found that matches the controller named 'Nothing'.", answer)
     End Sub
+
+    <Fact>
+    Public Sub APageSwitchesToTheMobileViewAndBack()
+        Dim page As String = browser.Get("/Contact")
+        For Each view As String In {"Mobile", "Desktop"}
+            Dim link As String = Regex.Match(page, "<a href=""([^""]+)"">Switch to " & view & "</a>").Groups(1).Value
+            page = browser.Get(WebUtility.HtmlDecode(link))
+            Assert.Equal("/Contact", browser.Address.AbsolutePath)
+            Assert.Contains("<h2>Contact</h2>", page)
+            Assert.Equal(view = "Mobile", page.Contains("id=""ctl00_form1"""))
+            Assert.Contains(view & " view |", page)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub SwitchingViewsNeverLeavesTheSite()
+        browser.Get("/SwitchView/Mobile?ReturnUrl=%2F%2Fexample.com%2F")
+        Assert.Equal(New Uri($"http://127.0.0.1:{SiteFixture.Port}/"), browser.Address)
+    End Sub
 End Class

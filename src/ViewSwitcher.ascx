@@ -1,0 +1,2 @@
+<%@ Control AutoEventWireup="true" Inherits="Dropdownlistsample.ViewSwitcher" %>
+<p><%: CurrentView %> view | <a href="<%: SwitchUrl %>">Switch to <%: AlternateView %></a></p>
