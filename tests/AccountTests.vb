@@ -7,17 +7,17 @@ Public Class AccountTests
     Private ReadOnly browser As New Browser()
 
     ''' <summary>Fills in and sends the form of the page last read, with its submit button.</summary>
-    Private Function Submit(ByVal page As String, ByVal button As String, ByVal ParamArray fields As String()) As String
+    Private Shared Function Submit(ByVal visitor As Browser, ByVal page As String, ByVal button As String, ByVal ParamArray fields As String()) As String
         Dim form As New Dictionary(Of String, String)
         form(Regex.Match(page, "<input type=""submit"" name=""([^""]+)"" value=""" & button & """").Groups(1).Value) = button
         For i As Integer = 0 To fields.Length - 1 Step 2
             form("ctl00$MainContent$" & fields(i)) = fields(i + 1)
         Next
-        Return browser.Post(page, form)
+        Return visitor.Post(page, form)
     End Function
 
     Private Function Register(ByVal email As String, ByVal password As String, ByVal confirmation As String) As String
-        Return Submit(browser.Get("/Account/Register"), "Register", "Email", email, "Password", password, "ConfirmPassword", confirmation)
+        Return Submit(browser, browser.Get("/Account/Register"), "Register", "Email", email, "Password", password, "ConfirmPassword", confirmation)
     End Function
 
     Private Function SignedIn() As Boolean
@@ -40,7 +40,7 @@ Public Class AccountTests
         Assert.DoesNotContain("Hello,", page)
         Assert.False(SignedIn())
 
-        page = Submit(browser.Get("/Account/Login?ReturnUrl=%2FContact"), "Log in", "Email", "bob@example.com", "Password", "secret2")
+        page = Submit(browser, browser.Get("/Account/Login?ReturnUrl=%2FContact"), "Log in", "Email", "bob@example.com", "Password", "secret2")
         Assert.Equal("/Contact", browser.Address.AbsolutePath)
         Assert.Contains("Hello, bob@example.com!", page)
     End Sub
@@ -49,10 +49,7 @@ Public Class AccountTests
     Public Sub AWrongPasswordSignsNobodyIn()
         Register("cid@example.com", "secret3", "secret3")
         Dim visitor As New Browser()
-        Dim page As String = visitor.Get("/Account/Login")
-        page = visitor.Post(page, New Dictionary(Of String, String) From {
-            {Regex.Match(page, "<input type=""submit"" name=""([^""]+)""").Groups(1).Value, "Log in"},
-            {"ctl00$MainContent$Email", "cid@example.com"}, {"ctl00$MainContent$Password", "wrong3"}})
+        Dim page As String = Submit(visitor, visitor.Get("/Account/Login"), "Log in", "Email", "cid@example.com", "Password", "wrong3")
         Assert.Contains("Invalid login attempt", page)
         Assert.Null(visitor.Cookies.GetCookies(visitor.Address)(".AspNet.ApplicationCookie"))
     End Sub

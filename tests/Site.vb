@@ -76,9 +76,13 @@ Public Class Browser
         Return response.Content.ReadAsStringAsync().Result
     End Function
 
-    ''' <summary>The value of the selected option of the select element whose name ends with the given name.</summary>
+    ''' <summary>The select element whose name ends with the given name.</summary>
+    Public Shared Function List(ByVal page As String, ByVal name As String) As String
+        Return Regex.Match(page, "<select name=""[^""]*\$" & name & """.*?</select>", RegexOptions.Singleline).Value
+    End Function
+
+    ''' <summary>The text of the selected option of that select element.</summary>
     Public Shared Function Selected(ByVal page As String, ByVal name As String) As String
-        Dim list As String = Regex.Match(page, "<select name=""[^""]*\$" & name & """.*?</select>", RegexOptions.Singleline).Value
-        Return Regex.Match(list, "<option selected=""selected"" value=""([^""]*)"">([^<]*)<").Groups(2).Value
+        Return Regex.Match(List(page, name), "<option selected=""selected"" value=""[^""]*"">([^<]*)<").Groups(1).Value
     End Function
 End Class

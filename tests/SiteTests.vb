@@ -18,7 +18,7 @@ Public Class SiteTests
     Public Sub BothListsHoldTheTwentyCategoriesWithTheirIds()
         Dim page As String = browser.Get("/DropdownListFeatures")
         For Each name As String In {"ddlRoles", "ddlMT"}
-            Dim list As String = Regex.Match(page, "<select name=""[^""]*\$" & name & """.*?</select>", RegexOptions.Singleline).Value
+            Dim list As String = Browser.List(page, name)
             Assert.Equal(20, Regex.Matches(list, "<option").Count)
             Assert.Contains("<option value=""11"">Art</option>", list)
             Assert.Contains("<option value=""25"">Management</option>", list)
@@ -39,7 +39,7 @@ Public Class SiteTests
         Dim page As String = browser.Get("/DropdownListFeatures")
         Dim fields As New Dictionary(Of String, String)
         For Each name As String In {"ddlRoles", "ddlMT"}
-            Dim list As String = Regex.Match(page, "<select name=""[^""]*\$" & name & """.*?</select>", RegexOptions.Singleline).Value
+            Dim list As String = Browser.List(page, name)
             fields("ctl00$MainContent$" & name) = Regex.Match(list, "<option value=""([^""]*)"">Sports<").Groups(1).Value
         Next
         page = browser.Post(page, fields)
