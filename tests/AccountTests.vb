@@ -20,15 +20,15 @@ Public Class AccountTests
         Return Submit(browser, browser.Get("/Account/Register"), "Register", "Email", email, "Password", password, "ConfirmPassword", confirmation)
     End Function
 
-    Private Function SignedIn() As Boolean
-        Return browser.Cookies.GetCookies(browser.Address)(".AspNet.ApplicationCookie") IsNot Nothing
+    Private Shared Function SignedIn(ByVal visitor As Browser) As Boolean
+        Return visitor.Cookies.GetCookies(visitor.Address)(".AspNet.ApplicationCookie") IsNot Nothing
     End Function
 
     <Fact>
     Public Sub RegisteringSignsTheNewUserIn()
         Dim page As String = Register("ann@example.com", "secret1", "secret1")
         Assert.Contains("Hello, ann@example.com!", page)
-        Assert.True(SignedIn())
+        Assert.True(SignedIn(browser))
     End Sub
 
     <Fact>
@@ -38,7 +38,7 @@ Public Class AccountTests
         page = browser.Post(page, New Dictionary(Of String, String) From {{"__EVENTTARGET", logOff}})
         Assert.Contains(">Log in</a>", page)
         Assert.DoesNotContain("Hello,", page)
-        Assert.False(SignedIn())
+        Assert.False(SignedIn(browser))
 
         page = Submit(browser, browser.Get("/Account/Login?ReturnUrl=%2FContact"), "Log in", "Email", "bob@example.com", "Password", "secret2")
         Assert.Equal("/Contact", browser.Address.AbsolutePath)
@@ -51,7 +51,7 @@ Public Class AccountTests
         Dim visitor As New Browser()
         Dim page As String = Submit(visitor, visitor.Get("/Account/Login"), "Log in", "Email", "cid@example.com", "Password", "wrong3")
         Assert.Contains("Invalid login attempt", page)
-        Assert.Null(visitor.Cookies.GetCookies(visitor.Address)(".AspNet.ApplicationCookie"))
+        Assert.False(SignedIn(visitor))
     End Sub
 
     <Fact>
@@ -60,6 +60,6 @@ Public Class AccountTests
         Assert.Contains("The password and confirmation password do not match.", page)
         page = Register("dee@example.com", "short", "short")
         Assert.Contains("Passwords must be at least 6 characters.", page)
-        Assert.False(SignedIn())
+        Assert.False(SignedIn(browser))
     End Sub
 End Class
