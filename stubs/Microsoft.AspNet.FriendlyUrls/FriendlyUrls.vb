@@ -24,7 +24,6 @@ Namespace Microsoft.AspNet.FriendlyUrls
 
         Public Overrides Function GetRouteData(ByVal httpContext As HttpContextBase) As RouteData
             Dim path As String = httpContext.Request.AppRelativeCurrentExecutionFilePath
-            If path.EndsWith("/") Then path &= "Default"
             If VirtualPathUtility.GetExtension(path) <> "" OrElse Not HostingEnvironment.VirtualPathProvider.FileExists(path & ".aspx") Then
                 Return Nothing
             End If
