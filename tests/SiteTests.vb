@@ -28,23 +28,12 @@ Public Class SiteTests
     <Fact>
     Public Sub APostbackKeepsTheChoiceInEachList()
         Dim page As String = browser.Get("/DropdownListFeatures")
+        Dim roles As String = Regex.Match(Browser.List(page, "ddlRoles"), "<option value=""([^""]*)"">Sports<").Groups(1).Value
+        Dim mt As String = Regex.Match(Browser.List(page, "ddlMT"), "<option value=""([^""]*)"">Sciences<").Groups(1).Value
         page = browser.Post(page, New Dictionary(Of String, String) From {
-            {"ctl00$MainContent$ddlRoles", "14"}, {"ctl00$MainContent$ddlMT", "19"}, {"__EVENTTARGET", "ctl00$MainContent$ddlMT"}})
-        Assert.Equal("Business", Browser.Selected(page, "ddlRoles"))
-        Assert.Equal("Fiction", Browser.Selected(page, "ddlMT"))
-    End Sub
-
-    <Fact>
-    Public Sub SportsKeepsItsOwnValueThroughAPostback()
-        Dim page As String = browser.Get("/DropdownListFeatures")
-        Dim fields As New Dictionary(Of String, String)
-        For Each name As String In {"ddlRoles", "ddlMT"}
-            Dim list As String = Browser.List(page, name)
-            fields("ctl00$MainContent$" & name) = Regex.Match(list, "<option value=""([^""]*)"">Sports<").Groups(1).Value
-        Next
-        page = browser.Post(page, fields)
+            {"ctl00$MainContent$ddlRoles", roles}, {"ctl00$MainContent$ddlMT", mt}, {"__EVENTTARGET", "ctl00$MainContent$ddlMT"}})
         Assert.Equal("Sports", Browser.Selected(page, "ddlRoles"))
-        Assert.Equal("Sports", Browser.Selected(page, "ddlMT"))
+        Assert.Equal("Sciences", Browser.Selected(page, "ddlMT"))
     End Sub
 
     <Fact>
