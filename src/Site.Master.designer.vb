@@ -2,6 +2,14 @@ Option Strict On
 Option Explicit On
 
 
-Partial Public Class ViewSwitcher
-
+Partial Public Class SiteMaster
+    
+    '''<summary>
+    '''MainContent control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents MainContent As Global.System.Web.UI.WebControls.ContentPlaceHolder
 End Class

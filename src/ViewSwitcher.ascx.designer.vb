@@ -1,5 +1,7 @@
 Option Strict On
 Option Explicit On
 
-Partial Public Class Site_Mobile
+
+Partial Public Class ViewSwitcher
+
 End Class
