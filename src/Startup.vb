@@ -62,8 +62,7 @@ Public Class Startup
 
         Public Function GenerateUserIdentity(ByVal manager As ApplicationUserManager) As ClaimsIdentity
             ' Note the authenticationType must match the one defined in CookieAuthenticationOptions.AuthenticationType
-            Dim userIdentity = manager.CreateIdentity(Me, DefaultAuthenticationTypes.ApplicationCookie)
-            Return userIdentity
+            Return manager.CreateIdentity(Me, DefaultAuthenticationTypes.ApplicationCookie)
     End Function
         ''' <summary>
         ''' Wraps the synchronous build in a completed task so the stamp validator, which expects a
@@ -125,13 +124,13 @@ End Class
             ' Encoding keeps characters such as + and & in the code from being read as query
             ' syntax.
             Dim relativeUrl As String = "/Account/ResetPassword?code=" & HttpUtility.UrlEncode(code)
-            Return New Uri(request.Url, relativeUrl).AbsoluteUri.ToString()
+            Return New Uri(request.Url, relativeUrl).AbsoluteUri
         End Function
 
         Public Shared Function GetUserConfirmationRedirectUrl(ByVal code As String, ByVal userId As String, ByVal request As HttpRequest) As String
             ' Both values are encoded separately so each survives as one query parameter.
             Dim relativeUrl As String = "/Account/Confirm?code=" & HttpUtility.UrlEncode(code) & "&userId=" & HttpUtility.UrlEncode(userId)
-            Return New Uri(request.Url, relativeUrl).AbsoluteUri.ToString()
+            Return New Uri(request.Url, relativeUrl).AbsoluteUri
         End Function
 
         Private Shared Function IsLocalUrl(ByVal url As String) As Boolean
